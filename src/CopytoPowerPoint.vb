@@ -19,9 +19,9 @@ Module CopytoPowerPoint
         oname = ""
 
         On Error Resume Next
-        ' A chart selection has no Areas, so the error from this check is ignored. Only a
-        ' multi-area range is rejected.
-        If Globals.ThisAddIn.Application.Selection.Areas.Count > 1 Then
+        ' A chart selection has no Areas, so only a range is checked. Only a multi-area range is
+        ' rejected.
+        If TypeName(Globals.ThisAddIn.Application.Selection) = "Range" AndAlso Globals.ThisAddIn.Application.Selection.Areas.Count > 1 Then
             MsgBox("Select a contiguous range only", MsgBoxStyle.Critical)
             Exit Sub
         End If
@@ -57,15 +57,12 @@ Module CopytoPowerPoint
 
         On Error Resume Next
         ' This attaches to a running PowerPoint. If none is running, the error is ignored and a
-        ' new instance is created from the class id.
+        ' new instance is created.
         newPowerpoint = GetObject(, "PowerPoint.Application")
         On Error GoTo 0
 
         If newPowerpoint Is Nothing Then
-            Dim MyType As Type
-            Dim clsidCalc As New System.Guid("91493441-5A91-11CF-8700-00AA0060263B")
-            MyType = System.Type.GetTypeFromCLSID(clsidCalc)
-            newPowerpoint = System.Activator.CreateInstance(MyType)
+            newPowerpoint = New PowerPoint.Application
         End If
         ' A presentation and window must exist before opres and ownd can be taken from the active
         ' ones.

@@ -17,7 +17,7 @@ Module CopytoWord
         activesheet = Globals.ThisAddIn.Application.ActiveSheet
         sheetname = activesheet.Name
         'check for multiple selection.  Values are collapsed into 1-column range which may not be expected
-        If Globals.ThisAddIn.Application.Selection.Areas.Count > 1 Then
+        If TypeName(Globals.ThisAddIn.Application.Selection) = "Range" AndAlso Globals.ThisAddIn.Application.Selection.Areas.Count > 1 Then
             MsgBox("Select a contiguous range only", vbCritical)
             Exit Sub
         End If
