@@ -8,7 +8,7 @@ Module Module1
 
     Public Const RETURN_KEY As Integer = 20660 'From Licence File
     Public Const KEY_CODE As String = "YOUR_LICENCE_KEY_CODE"  'From Licence Manager
-    Public address As String = "http://www.addin-updates.example/uploads/Updates/Excel_Add-In_Latest_Version.txt"
+    Public address As String = My.Settings.update_URL
     Public oprogram As String = "PowerPoint_Add-In"  'Change according to name of Add-In -- "Chart_Labeller" etc!
     Public Num(4) As Integer
     Public excelapp As Excel.Application
@@ -505,7 +505,7 @@ Module Module1
             If oWebconnect Then
                 Dim READER As New StreamReader(CLIENT.OpenRead(address))
                 a = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
-                a = Right(a, Len(a) - 4)  'Removes CALMEMEX  identifier
+                a = Right(a, Len(a) - 8)  'Removes CALMEMEX  identifier
                 latestversion = a
                 b = Microsoft.VisualBasic.Right(Trim(READER.ReadLine), 1)   'Reads in line 2, puts into a string
                 e = Trim(READER.ReadLine())   'Reads in line 3, puts into a string
@@ -554,8 +554,8 @@ Module Module1
         If oWebconnect Then
             Dim READER As New StreamReader(CLIENT.OpenRead(address))
             a = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
-            If Left(a, 4) = "CALMEMEX" Then   'Checks for CALMEMEX triplet String
-                a = Right(a, Len(a) - 4)  'Removes CALMEMEX  identifier
+            If Left(a, 8) = "CALMEMEX" Then   'Checks for CALMEMEX triplet String
+                a = Right(a, Len(a) - 8)  'Removes CALMEMEX  identifier
                 ovalidfile = True
                 Return True
             Else

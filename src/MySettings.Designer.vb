@@ -256,6 +256,24 @@ Partial Friend NotInheritable Class MySettings
             Me("lastadd") = value
         End Set
     End Property
+    
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("http://www.addin-updates.example/uploads/Updates/Excel_Add-In_Latest_Version.txt")>  _
+    Public ReadOnly Property update_URL() As String
+        Get
+            Return CType(Me("update_URL"),String)
+        End Get
+    End Property
+    
+    <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Configuration.DefaultSettingValueAttribute("https://secure.softwarekey.com/solo/webservices/XmlLicenseService.asmx")>  _
+    Public ReadOnly Property service_URL() As String
+        Get
+            Return CType(Me("service_URL"),String)
+        End Get
+    End Property
 End Class
 
 Namespace My

@@ -27,7 +27,7 @@ Module Webservice
         'do the update check and show the update button if an update is available
 
         Dim xmlhttp60 As New MSXML2.XMLHTTP60
-        Dim url As String = "https://secure.softwarekey.com/solo/webservices/XmlLicenseService.asmx"
+        Dim url As String = My.Settings.service_URL
         ' The empty xmlns takes these elements out of the default namespace that UpdateCheck
         ' declares further down, so they sit in no namespace.
         Dim strFields As String = "<LicenseUpdateCheck xmlns="""">"
