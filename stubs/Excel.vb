@@ -83,6 +83,7 @@ Namespace Microsoft.Office.Interop.Excel
                         End If
                 End Select
             Next
+            book.Names.Sort(Function(x, y) String.Compare(x.Name, y.Name, StringComparison.OrdinalIgnoreCase)) ' as Excel lists them
             If app.Selection Is Nothing Then app.Selection = book.Range("A1", app.ActiveSheet)
             Return book
         End Function
