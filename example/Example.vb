@@ -5,20 +5,19 @@
 ' Usage: Example.exe workbook.txt [answer] control ...
 Imports Microsoft.Office.Interop
 
-Module Example
-    Private ReadOnly answers As New Queue(Of String)
+Public Module Example
+    Public ReadOnly Answers As New Queue(Of String)
+    ''' <summary>The text of each message box answered.</summary>
+    Public ReadOnly Messages As New List(Of String)
+    ''' <summary>The Excel that Start opened.</summary>
+    Public App As Excel.Application
+    Private WithEvents timer As Timer
 
     Sub Main(args As String())
-        Dim app As New Excel.Application
-        app.Workbooks.Open(args(0))
-        Dim timer As New Timer With {.Interval = 100}
-        AddHandler timer.Tick, AddressOf answer
-        timer.Start()
-        Dim addin As New ThisAddIn
-        addin.Load(app)
+        Dim addin = Start(args(0))
         For Each name In args.Skip(1)
             If {"Yes", "No", "OK"}.Contains(name) Then
-                answers.Enqueue(name)
+                Answers.Enqueue(name)
             Else
                 Console.WriteLine("Click " & name)
                 addin.Ribbons(0).Control(name).PerformClick()
@@ -59,6 +58,18 @@ Module Example
         Environment.Exit(0)
     End Sub
 
+    ''' <summary>Opens the workbook in Excel, answers message boxes from now on, and loads the add-in.</summary>
+    Public Function Start(workbook As String) As ThisAddIn
+        App = New Excel.Application
+        App.Workbooks.Open(workbook)
+        timer?.Dispose()
+        timer = New Timer With {.Interval = 50}
+        timer.Start()
+        Dim addin As New ThisAddIn
+        addin.Load(App)
+        Return addin
+    End Function
+
     Private Sub show(parent As Control)
         For Each c As Control In parent.Controls
             If c.Visible AndAlso c.Text <> "" Then Console.WriteLine("  " & c.Text)
@@ -66,13 +77,13 @@ Module Example
         Next
     End Sub
 
-    ''' <summary>Answers an open message box as the user named, or with its last button.</summary>
-    Private Sub answer(sender As Object, e As EventArgs)
+    Private Sub answer(sender As Object, e As EventArgs) Handles timer.Tick
         For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
             Dim buttons = box.Controls.OfType(Of Button).ToList()
-            Dim wanted = If(answers.Count > 0, answers.Dequeue(), "")
+            Dim wanted = If(Answers.Count > 0, Answers.Dequeue(), "")
             Dim button = If(buttons.FirstOrDefault(Function(b) b.Text = wanted), buttons.Last())
-            Console.WriteLine("Message: {0} -> {1}", box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box), button.Text)
+            Messages.Add(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(box))
+            Console.WriteLine("Message: {0} -> {1}", Messages.Last(), button.Text)
             button.PerformClick()
         Next
     End Sub
