@@ -73,6 +73,7 @@ Public Class UpdateTests
         End Try
         Dim window = Application.OpenForms.OfType(Of Updater).Single()
         Assert.Equal("Your software is up to date.", window.Label1.Text)
+        Assert.Matches("^Installed Version: \d+\.\d+\.\d+\.\d+$", window.Label2.Text)
         Assert.Equal("REFUSED", window.Label5.Text)
         Assert.False(window.Label3.Visible OrElse window.Label4.Visible OrElse window.Button1.Visible OrElse window.LinkLabel1.Visible)
     End Sub
