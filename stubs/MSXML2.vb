@@ -26,7 +26,7 @@ Namespace MSXML2
         Private method, url As String
         Public responseText As String
 
-        Public Sub open(bstrMethod As String, bstrUrl As String, Optional varAsync As Boolean = True)
+        Public Sub open(bstrMethod As String, bstrUrl As String, varAsync As Boolean)
             method = bstrMethod
             url = bstrUrl
         End Sub
@@ -36,9 +36,9 @@ Namespace MSXML2
         End Sub
 
         ''' <summary>Always synchronous: returns once the whole answer is in responseText.</summary>
-        Public Sub send(Optional varBody As String = Nothing)
+        Public Sub send(varBody As String)
             client.Encoding = Text.Encoding.UTF8
-            responseText = If(varBody Is Nothing, client.DownloadString(url), client.UploadString(url, method.ToUpperInvariant(), varBody))
+            responseText = client.UploadString(url, method.ToUpperInvariant(), varBody)
         End Sub
     End Class
 
