@@ -10,7 +10,7 @@ Module Module1
     Public Const KEY_CODE As String = "YOUR_LICENCE_KEY_CODE"  'From Licence Manager
     Public address As String = My.Settings.update_URL
     Public oprogram As String = "PowerPoint_Add-In"  'Change according to name of Add-In -- "Chart_Labeller" etc!
-    Public Num(4) As Integer
+    Public Num(4) As Long
     Public excelapp As Excel.Application
     Public excelworkbook, activebook As Excel.Workbook
     Public excelworksheet, activesheet As Excel.Worksheet

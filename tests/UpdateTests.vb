@@ -60,6 +60,7 @@ Public Class UpdateTests
         Assert.Equal("Uselatest", sortnumerical("1.10.0.0", "1.9.0.0"))
         Assert.Equal("UseInstalled", sortnumerical("1.9.0.0", "1.10.0.0"))
         Assert.Equal("UseInstalled", sortnumerical("1.2.3.4", "1.2.3.4"))
+        Assert.Equal("Uselatest", sortnumerical("3.0.0.0", "2.9.9.9"))
         Assert.Equal("Uselatest", sortnumerical("0.0.0.1", ""))
     End Sub
 
