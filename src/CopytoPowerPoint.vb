@@ -297,6 +297,7 @@ Module CopytoPowerPoint
                 copytype = currenttype
             End If
         Next oname
+        misspaste = False
 
         Globals.ThisAddIn.Application.StatusBar = "Processing Complete"
         newPowerpoint.ActiveWindow.ViewType = PpViewType.ppViewNormal

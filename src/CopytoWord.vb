@@ -287,6 +287,7 @@ error1:
             End If
 
         Next
+        misspaste = False
 
         newPowerpoint = Nothing
         Globals.ThisAddIn.Application.StatusBar = "Processing Complete"

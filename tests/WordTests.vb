@@ -21,10 +21,11 @@ Public Class WordTests
     End Sub
 
     <Fact>
-    Public Sub Published_names_go_to_Word_and_a_blank_cell_gets_no_paste()
-        Dim ribbon = Start("name|Pub_Table|=Data!$A$1:$C$3|Pub", "name|Pub_Empty|=Data!$E$1|Pub", "name|Lost|=#REF!|Pub")
+    Public Sub Published_names_go_to_Word_and_a_blank_cell_gets_no_paste_nor_stops_the_next_paste()
+        Dim ribbon = Start("name|Pub_Table|=Data!$A$1:$C$3|Pub", "name|Pub_Zz_Empty|=Data!$E$1|Pub", "name|Lost|=#REF!|Pub", "select|A1:C3")
         ribbon.Button39.PerformClick()
-        Assert.Equal("¶ / picture Data!$A$1:$C$3 at 0,0 size 144 x 45 / ¶", Document())
+        ribbon.Button2.PerformClick()
+        Assert.Equal("picture Data!$A$1:$C$3 at 0,0 size 144 x 45 / ¶ / ¶ / table Data!$A$1:$C$3 at 0,0 size 144 x 45 / ¶", Document())
     End Sub
 
     <Fact>
