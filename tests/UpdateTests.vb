@@ -22,7 +22,7 @@ Public Class UpdateTests
             IO.File.WriteAllText(IO.Path.Combine(folder, "update.txt"), "VERSION2.0.0.0")
             ribbon.Button12.PerformClick()
         Finally
-            server.Close()
+            server.Stop()
         End Try
         ribbon.Button12.PerformClick()
         Assert.StartsWith("A new version of this software is available.", Example.Messages(0))
@@ -51,7 +51,7 @@ Public Class UpdateTests
             Assert.Equal(3, Application.OpenForms.OfType(Of Form1).Count())
             Assert.Empty(Example.Messages)
         Finally
-            server.Close()
+            server.Stop()
         End Try
     End Sub
 
@@ -70,7 +70,7 @@ Public Class UpdateTests
         Try
             Start().Button13.PerformClick()
         Finally
-            server.Close()
+            server.Stop()
         End Try
         Dim window = Application.OpenForms.OfType(Of Updater).Single()
         Assert.Equal("Your software is up to date.", window.Label1.Text)
