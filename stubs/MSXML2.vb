@@ -5,8 +5,13 @@ Namespace MSXML2
     Public Class DOMDocument60
         Private ReadOnly document As New Xml.XmlDocument
 
+        ''' <summary>False, as MSXML, when the text is not well-formed XML.</summary>
         Public Function loadXML(bstrXML As String) As Boolean
-            document.LoadXml(bstrXML)
+            Try
+                document.LoadXml(bstrXML)
+            Catch ex As Xml.XmlException
+                Return False
+            End Try
             Return True
         End Function
 
@@ -35,10 +40,16 @@ Namespace MSXML2
             client.Headers(bstrHeader) = bstrValue
         End Sub
 
-        ''' <summary>Always synchronous: returns once the whole answer is in responseText.</summary>
+        ''' <summary>Always synchronous: returns once the whole answer is in responseText, an error status's too, as MSXML.</summary>
         Public Sub send(varBody As String)
             client.Encoding = Text.Encoding.UTF8
-            responseText = client.UploadString(url, method.ToUpperInvariant(), varBody)
+            Try
+                responseText = client.UploadString(url, method.ToUpperInvariant(), varBody)
+            Catch ex As Net.WebException When ex.Response IsNot Nothing
+                Using response = ex.Response, reader As New IO.StreamReader(response.GetResponseStream())
+                    responseText = reader.ReadToEnd()
+                End Using
+            End Try
         End Sub
     End Class
 
