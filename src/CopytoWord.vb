@@ -117,7 +117,7 @@ Module CopytoWord
             End If
 
             If obutton = 3 Then 'paste keep source formatting
-                newword.Selection.PasteSpecial(word.WdPasteDataType.wdPasteShape)
+                newword.Selection.PasteSpecial(DataType:=word.WdPasteDataType.wdPasteShape)
             End If
 
             If obutton = 22 Then 'paste linked object

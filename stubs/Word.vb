@@ -105,7 +105,12 @@ Namespace Microsoft.Office.Interop.Word
             If ShapeRange.Kind = "table" Then Tables = New Items(Of Table) From {New Table}
         End Sub
 
-        Public Sub PasteSpecial(DataType As WdPasteDataType, Optional Link As Boolean = False, Optional Placement As Object = Nothing, Optional DisplayAsIcon As Boolean = False)
+        ''' <summary>Word's order of arguments; with no DataType, the kind a plain paste gives.</summary>
+        Public Sub PasteSpecial(Optional IconIndex As Object = Nothing, Optional Link As Boolean = False, Optional Placement As Object = Nothing, Optional DisplayAsIcon As Boolean = False, Optional DataType As Object = Nothing)
+            If DataType Is Nothing Then
+                paste("")
+                Return
+            End If
             Select Case DataType
                 Case WdPasteDataType.wdPasteBitmap
                     paste("picture")
