@@ -61,7 +61,11 @@ Module Webservice
 
         xmlhttp60.setRequestHeader("Content-Type", "text/xml; charset=utf-8")
         xmlhttp60.send(strSoapXML)
-        pObjXMLDoc60.loadXML(xmlhttp60.responseText)
+        ' An error status, a fault or a body that is not XML holds no LicenseUpdateCheck to read.
+        If Not pObjXMLDoc60.loadXML(xmlhttp60.responseText) OrElse pObjXMLDoc60.selectSingleNode("//LicenseUpdateCheck") Is Nothing Then
+            MsgBox("The update check failed: the licence service gave no answer", MsgBoxStyle.Critical)
+            Exit Sub
+        End If
 
         'response
         strStatus = pObjXMLDoc60.selectSingleNode("//LicenseUpdateCheck/Status").text

@@ -79,8 +79,8 @@ Public Class UpdateTests
         Assert.False(window.Label3.Visible OrElse window.Label4.Visible OrElse window.Button1.Visible OrElse window.LinkLabel1.Visible)
     End Sub
 
-    <Fact>
-    Public Sub Licence_service_GOURL_shows_the_latest_version_and_its_link()
+    ''' <summary>Clicks Button13 while a licence service answers with the status and body given; returns the request.</summary>
+    Private Function CheckWithService(status As Integer, body As String) As String
         Dim ribbon = Start()
         Dim listener As New HttpListener
         listener.Prefixes.Add(Served)
@@ -89,9 +89,8 @@ Public Class UpdateTests
         Dim service = Task.Run(Sub()
                                    Dim context = listener.GetContext()
                                    request = New IO.StreamReader(context.Request.InputStream).ReadToEnd()
-                                   Dim answer = Text.Encoding.UTF8.GetBytes("<a><LicenseUpdateCheck><Status>0</Status><ResultCode>0</ResultCode><VersionString>9.9</VersionString>" &
-                                       "<LatestFreeVersion>9.9</LatestFreeVersion><ShortMessage>New</ShortMessage><URLInfo>" & Served & "info</URLInfo>" &
-                                       "<URLFileServerName>" & Served & "file</URLFileServerName><ActionToTake>GOURL</ActionToTake></LicenseUpdateCheck></a>")
+                                   Dim answer = Text.Encoding.UTF8.GetBytes(body)
+                                   context.Response.StatusCode = status
                                    context.Response.OutputStream.Write(answer, 0, answer.Length)
                                    context.Response.Close()
                                End Sub)
@@ -101,10 +100,28 @@ Public Class UpdateTests
         Finally
             listener.Close()
         End Try
+        Return request
+    End Function
+
+    <Fact>
+    Public Sub Licence_service_GOURL_shows_the_latest_version_and_its_link()
+        Dim request = CheckWithService(200, "<a><LicenseUpdateCheck><Status>0</Status><ResultCode>0</ResultCode><VersionString>9.9</VersionString>" &
+                                       "<LatestFreeVersion>9.9</LatestFreeVersion><ShortMessage>New</ShortMessage><URLInfo>" & Served & "info</URLInfo>" &
+                                       "<URLFileServerName>" & Served & "file</URLFileServerName><ActionToTake>GOURL</ActionToTake></LicenseUpdateCheck></a>")
         Dim window = Application.OpenForms.OfType(Of Updater).Single()
         Assert.Equal("Latest version: 9.9", window.Label3.Text)
         Assert.Equal(Served & "info", window.LinkLabel1.Text)
         Assert.Equal(Served & "file", URLFile)
         Assert.Contains("<Version>" & window.Label2.Text.Replace("Installed Version: ", "") & "</Version>", request)
+    End Sub
+
+    <Fact>
+    Public Sub Licence_service_error_or_fault_is_reported_and_opens_no_window()
+        Dim failed = "The update check failed: the licence service gave no answer"
+        CheckWithService(500, "Server Error")
+        Assert.Equal(failed, Example.Messages.Single())
+        CheckWithService(200, "<Envelope><Body><Fault><Reason>Down</Reason></Fault></Body></Envelope>")
+        Assert.Equal(failed, Example.Messages.Single())
+        Assert.Empty(Application.OpenForms.OfType(Of Updater))
     End Sub
 End Class
