@@ -16,6 +16,7 @@ Module CopytoWord
         activebook = Globals.ThisAddIn.Application.ActiveWorkbook
         activesheet = Globals.ThisAddIn.Application.ActiveSheet
         sheetname = activesheet.Name
+        header_text = sheetname
         'check for multiple selection.  Values are collapsed into 1-column range which may not be expected
         If TypeName(Globals.ThisAddIn.Application.Selection) = "Range" AndAlso Globals.ThisAddIn.Application.Selection.Areas.Count > 1 Then
             MsgBox("Select a contiguous range only", vbCritical)
@@ -288,6 +289,8 @@ error1:
 
         Next
         misspaste = False
+        opagebreak = False
+        olandscape = mainlandscape
 
         newPowerpoint = Nothing
         Globals.ThisAddIn.Application.StatusBar = "Processing Complete"
@@ -408,6 +411,8 @@ error1:
                 End If
             Next
         Next
+        opagebreak = False
+        olandscape = mainlandscape
 
         Globals.ThisAddIn.Application.StatusBar = "Processing Complete"
     End Sub

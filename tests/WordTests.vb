@@ -29,23 +29,26 @@ Public Class WordTests
     End Sub
 
     <Fact>
-    Public Sub Comment_flags_break_pages_turn_sections_skip_items_and_captions_name_them()
+    Public Sub Comment_flags_break_pages_turn_sections_skip_items_and_captions_name_them_and_the_next_paste_by_its_sheet()
         Dim ribbon = Start("name|A_One|=Data!$A$1:$C$3|Pub", "name|B_Two|=Data!$A$1:$A$3|PicY", "name|C_Three|=Data!$A$1:$C$3|PubNL",
-                           "name|D_Four|=Data!$A$1:$C$3|PubNL", "name|E_Five|=Data!$A$1:$C$3|PubNNP", "name|F_Six|=Data!$E$1|Pub")
+                           "name|D_Four|=Data!$A$1:$C$3|PubNL", "name|E_Five|=Data!$A$1:$C$3|PubNNP", "name|F_Six|=Data!$E$1|Pub",
+                           "name|G_Seven|=Data!$A$1:$C$3|PubYLP", "select|A1:C3")
         ribbon.CheckBox3.PerformClick()
         ribbon.Button41.PerformClick()
+        ribbon.Button2.PerformClick()
         Dim table = "table Data!$A$1:$C$3 at 0,0 size 144 x 45"
         Assert.Equal(String.Join(" / ", "One¶", table, "¶", "break wdPageBreak", "Two¶", "picture Data!$A$1:$A$3 at 0,0 size 48 x 45", "¶",
                                  "break wdSectionBreakNextPage", "orientation wdOrientLandscape", "Three¶", table, "¶", "Four¶", table, "¶",
-                                 "break wdSectionBreakNextPage", "orientation wdOrientPortrait", "Six¶", "¶"), Document())
+                                 "break wdSectionBreakNextPage", "orientation wdOrientPortrait", "Six¶", "¶", "Data¶", table, "¶"), Document())
     End Sub
 
     <Fact>
     Public Sub Published_pivots_go_to_Word_and_one_on_a_protected_sheet_is_reported_and_skipped()
-        Dim ribbon = Start("pivot|Pivot A|A1:B3|Pub", "sheet|Locked|protected", "pivot|Pivot L|A1:B2|Pub")
+        Dim ribbon = Start("pivot|Pivot A|A1:B3|Pub", "pivot|Pivot Z|A1:B3|PubYLP", "select|A1:C3", "sheet|Locked|protected", "pivot|Pivot L|A1:B2|Pub")
         ribbon.CheckBox3.PerformClick()
         ribbon.Button46.PerformClick()
-        Assert.Equal("Data (Pivot A)¶ / picture Data!$A$1:$B$3 at 0,0 size 96 x 45 / ¶", Document())
+        ribbon.Button1.PerformClick()
+        Assert.Equal("Data (Pivot A)¶ / picture Data!$A$1:$B$3 at 0,0 size 96 x 45 / ¶ / Data¶ / picture Data!$A$1:$C$3 at 0,0 size 144 x 45 / ¶", Document())
         Assert.Equal("Pivot L is on a protected sheet... cannot copy", Example.Messages.Single())
     End Sub
 
