@@ -398,10 +398,11 @@ Module Module1
             Globals.ThisAddIn.Application.ScreenUpdating = False ' Switch off screen updates
             Globals.ThisAddIn.Application.ActiveChart.HasLegend = True ' Set legend property to True
             n = Globals.ThisAddIn.Application.ActiveChart.Legend.LegendEntries.Count
-            Dim Incr As Integer = n / 4
+            Dim Incr As Integer = Math.Max((n + 3) \ 4, 1)
             Dim Incrmt As Integer = Int(255 / Incr)
             For i = 1 To 4
                 For j = 1 To Incr
+                    If entry > n Then Exit For
                     Globals.ThisAddIn.Application.ActiveChart.Legend.LegendEntries(entry).LegendKey.Border.LineStyle = Excel.XlLineStyle.xlLineStyleNone
                     Globals.ThisAddIn.Application.ActiveChart.Legend.LegendEntries(entry).LegendKey.Interior.Color = RGB(Green, Red, Blue)
                     If i = 1 Then Red = Red + Incrmt

@@ -29,6 +29,18 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
+    Public Sub Surface_colours_reach_every_legend_entry_when_there_are_three_one_or_none()
+        For Each entries In {3, 1, 0}
+            Dim ribbon = Start(Surface.Replace("|8", "|" & entries), "activechart|Surface")
+            Example.Answers.Enqueue("Yes")
+            ribbon.Button11.PerformClick()
+            Dim keys = Example.App.ActiveChart.Legend.LegendEntries.Select(Function(l) l.LegendKey)
+            Assert.Equal({&HFF0000, &HFFFF00, &HFF00}.Take(entries), keys.Select(Function(k) k.Interior.Color))
+            Assert.True(keys.All(Function(k) k.Border.LineStyle = Excel.XlLineStyle.xlLineStyleNone))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Surface_colours_change_nothing_when_answered_No_or_with_no_active_chart()
         Dim ribbon = Start(Surface, "activechart|Surface")
         Example.Answers.Enqueue("No")
