@@ -556,6 +556,7 @@ Module Module1
             Dim READER As New StreamReader(CLIENT.OpenRead(address))
             a = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
             READER.Close()
+            CLIENT.Dispose()
             If Left(a, 8) = "CALMEMEX" Then   'Checks for CALMEMEX triplet String
                 a = Right(a, Len(a) - 8)  'Removes CALMEMEX  identifier
                 ovalidfile = True
