@@ -298,6 +298,7 @@ Module CopytoPowerPoint
             End If
         Next oname
         misspaste = False
+        neednewpage = False
 
         Globals.ThisAddIn.Application.StatusBar = "Processing Complete"
         newPowerpoint.ActiveWindow.ViewType = PpViewType.ppViewNormal
@@ -448,6 +449,7 @@ Module CopytoPowerPoint
             End If
 
         Next sheet
+        neednewpage = False
 
         Globals.ThisAddIn.Application.StatusBar = "Processing Complete"
         newPowerpoint.ActiveWindow.ViewType = PpViewType.ppViewNormal

@@ -63,11 +63,21 @@ Public Class PowerPointTests
     End Sub
 
     <Fact>
-    Public Sub All_charts_of_visible_sheets_go_to_slides()
-        Dim ribbon = Start("chart|Chart A|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0",
+    Public Sub All_charts_of_visible_sheets_go_to_slides_whatever_flag_the_run_before_ended_on()
+        Dim ribbon = Start("name|Last|=Data!$A$1:$C$3|PubNNNS", "pivot|Pivot S|A1:B3|PubNNNS", "chart|Chart A|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0",
+                           "chart|Chart B|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0",
                            "sheet|Hidden|hidden", "chart|Chart H|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0")
         ribbon.Button40.PerformClick()
-        Assert.Equal({"title DataChart A | shape Chart A at 18.3,90 size 683.3 x 410"}, Slides())
+        Assert.Equal({"title DataChart A | shape Chart A at 18.3,90 size 683.3 x 410", "title DataChart B | shape Chart B at 18.3,90 size 683.3 x 410"}, Slides())
+
+        Dim twoCharts = {"title  | shape Chart A at 10,90 size 350 x 210 | shape Chart B at 360,90 size 350 x 210"}
+        ribbon.Button15.PerformClick()
+        ribbon.Button27.PerformClick()
+        ribbon.Button40.PerformClick()
+        Assert.Equal(twoCharts, Slides())
+        ribbon.Button33.PerformClick()
+        ribbon.Button40.PerformClick()
+        Assert.Equal(twoCharts, Slides())
     End Sub
 End Class
 
