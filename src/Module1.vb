@@ -566,6 +566,7 @@ Module Module1
                 Return False
             End If
         Else
+            ovalidfile = False
             Return False
         End If
 

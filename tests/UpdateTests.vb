@@ -17,9 +17,10 @@ Public Class UpdateTests
         Try
             Example.Answers.Enqueue("No")
             ribbon.Button12.PerformClick()
-            My.Settings.version = "2.0.0.0"
-            ribbon.Button12.PerformClick()
             IO.File.WriteAllText(IO.Path.Combine(folder, "update.txt"), "VERSION2.0.0.0")
+            ribbon.Button12.PerformClick()
+            IO.File.WriteAllText(IO.Path.Combine(folder, "update.txt"), "CALMEMEX2.0.0.0")
+            My.Settings.version = "2.0.0.0"
             ribbon.Button12.PerformClick()
         Finally
             server.Stop()
@@ -27,7 +28,7 @@ Public Class UpdateTests
         ribbon.Button12.PerformClick()
         Assert.StartsWith("A new version of this software is available.", Example.Messages(0))
         Dim latest = "You have the latest version" & vbCr, none = "No Update trigger exists"
-        Assert.Equal({latest, latest, none, latest, none}, Example.Messages.Skip(1))
+        Assert.Equal({latest, none, latest, latest, none}, Example.Messages.Skip(1))
     End Sub
 
     <Fact>
