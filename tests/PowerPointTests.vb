@@ -1,7 +1,9 @@
 Public Class PowerPointTests
+    Private Const ChartA = "chart|Chart A|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0"
+
     <Fact>
     Public Sub Selection_goes_to_a_titled_slide_as_a_range_or_a_chart()
-        Dim ribbon = Start("chart|Chart A|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0", "select|A1:C3")
+        Dim ribbon = Start(ChartA, "select|A1:C3")
         ribbon.Button4.PerformClick()
         Assert.Equal({"title Data | picture Data!$A$1:$C$3 at 10,90 size 700 x 218.8"}, Slides())
 
@@ -64,9 +66,8 @@ Public Class PowerPointTests
 
     <Fact>
     Public Sub All_charts_of_visible_sheets_go_to_slides_whatever_flag_the_run_before_ended_on()
-        Dim ribbon = Start("name|Last|=Data!$A$1:$C$3|PubNNNS", "pivot|Pivot S|A1:B3|PubNNNS", "chart|Chart A|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0",
-                           "chart|Chart B|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0",
-                           "sheet|Hidden|hidden", "chart|Chart H|360|216|=SERIES(Data!$C$1,Data!$B$2:$B$3,Data!$C$2:$C$3,1)|0")
+        Dim ribbon = Start("name|Last|=Data!$A$1:$C$3|PubNNNS", "pivot|Pivot S|A1:B3|PubNNNS", ChartA, ChartA.Replace("Chart A", "Chart B"),
+                           "sheet|Hidden|hidden", ChartA.Replace("Chart A", "Chart H"))
         ribbon.Button40.PerformClick()
         Assert.Equal({"title DataChart A | shape Chart A at 18.3,90 size 683.3 x 410", "title DataChart B | shape Chart B at 18.3,90 size 683.3 x 410"}, Slides())
 
