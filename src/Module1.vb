@@ -404,11 +404,11 @@ Module Module1
                 For j = 1 To Incr
                     If entry > n Then Exit For
                     Globals.ThisAddIn.Application.ActiveChart.Legend.LegendEntries(entry).LegendKey.Border.LineStyle = Excel.XlLineStyle.xlLineStyleNone
-                    Globals.ThisAddIn.Application.ActiveChart.Legend.LegendEntries(entry).LegendKey.Interior.Color = RGB(Green, Red, Blue)
-                    If i = 1 Then Red = Red + Incrmt
+                    Globals.ThisAddIn.Application.ActiveChart.Legend.LegendEntries(entry).LegendKey.Interior.Color = RGB(Red, Green, Blue)
+                    If i = 1 Then Green = Green + Incrmt
                     If i = 2 Then Blue = Blue - Incrmt
-                    If i = 3 Then Green = Green + Incrmt
-                    If i = 4 Then Red = Red - Incrmt
+                    If i = 3 Then Red = Red + Incrmt
+                    If i = 4 Then Green = Green - Incrmt
                     entry = entry + 1
                 Next
                 j = 1
