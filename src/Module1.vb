@@ -445,35 +445,35 @@ Module Module1
     End Sub
 
     Public Function sortnumerical(ByVal latestversion, ByVal installedversion)
-        Dim instver, calcnum As Long
+        Dim latestnum, installednum As Long
         If installedversion = "" Then installedversion = "0.0.0.0"
-        instver = parseversion(latestversion)
-        calcnum = parseversion(installedversion)
-        If instver > calcnum Then
+        latestnum = parseversion(latestversion)
+        installednum = parseversion(installedversion)
+        If latestnum > installednum Then
             Return "Uselatest"
         Else
             Return "UseInstalled"
         End If
     End Function
 
-    Public Function parseversion(ByVal nnn As String)
-        Dim no, no1 As Integer
-        no = 1
-        no1 = 0
-        For i = 1 To Len(nnn)
-            If Mid(nnn, i, 1) = "." Then
-                If no = 1 Then
-                    Num(1) = Val(Left(nnn, i - 1))
-                    no1 = i
-                    no = 2
-                ElseIf no = 2 Then
-                    Num(2) = Val(Mid(nnn, no1 + 1, i - no1))
-                    no1 = i
-                    no = 3
-                ElseIf no = 3 Then
-                    Num(3) = Val(Mid(nnn, no1 + 1, i - no1))
-                    no1 = i
-                    Num(4) = Val(Microsoft.VisualBasic.Right(nnn, Len(nnn) - no1))
+    Public Function parseversion(ByVal version As String)
+        Dim part, lastdot As Integer
+        part = 1
+        lastdot = 0
+        For i = 1 To Len(version)
+            If Mid(version, i, 1) = "." Then
+                If part = 1 Then
+                    Num(1) = Val(Left(version, i - 1))
+                    lastdot = i
+                    part = 2
+                ElseIf part = 2 Then
+                    Num(2) = Val(Mid(version, lastdot + 1, i - lastdot))
+                    lastdot = i
+                    part = 3
+                ElseIf part = 3 Then
+                    Num(3) = Val(Mid(version, lastdot + 1, i - lastdot))
+                    lastdot = i
+                    Num(4) = Val(Microsoft.VisualBasic.Right(version, Len(version) - lastdot))
                 End If
             End If
         Next
