@@ -367,20 +367,18 @@ Module Module1
 
     Public Sub AttachLabelsToPoints()
         Dim TheSeries As String
-        Dim x As Integer
         Dim I As Integer
         activebook = Globals.ThisAddIn.Application.ActiveWorkbook
         activesheet = Globals.ThisAddIn.Application.ActiveSheet
         Globals.ThisAddIn.Application.ScreenUpdating = False
         TheSeries = Globals.ThisAddIn.Application.ActiveChart.SeriesCollection(1).Formula
-        TheSeries = Mid(TheSeries, InStr(InStr(TheSeries, ",", CompareMethod.Binary), TheSeries, Mid(Left(TheSeries, InStr(TheSeries, "!", CompareMethod.Binary) - 1), 9), CompareMethod.Binary))
-        TheSeries = Left(TheSeries, InStr(InStr(TheSeries, "!", CompareMethod.Binary), TheSeries, ",", CompareMethod.Binary) - 1)
-        Do While Microsoft.VisualBasic.Left(TheSeries, 1) = ","
+        TheSeries = Mid(TheSeries, InStr(InStr(TheSeries, ","), TheSeries, Mid(Left(TheSeries, InStr(TheSeries, "!") - 1), 9)))
+        TheSeries = Left(TheSeries, InStr(InStr(TheSeries, "!"), TheSeries, ",") - 1)
+        Do While Left(TheSeries, 1) = ","
             TheSeries = Mid(TheSeries, 2)
         Loop
 
-        x = 1
-        For I = x To Globals.ThisAddIn.Application.Selection.Range(TheSeries).Cells.Count
+        For I = 1 To Globals.ThisAddIn.Application.Selection.Range(TheSeries).Cells.Count
             Globals.ThisAddIn.Application.ActiveChart.SeriesCollection(1).Points(I).HasDataLabel = True
             Globals.ThisAddIn.Application.ActiveChart.SeriesCollection(1).Points(I).DataLabel.Text = Globals.ThisAddIn.Application.Selection.Range(TheSeries).Cells(I, 1).Offset(0, -1).Value
         Next I
@@ -431,8 +429,8 @@ Module Module1
                 My.Settings.Save()
             End If
             If sortnumerical(latestversion, installedversion) = "Uselatest" Then
-                ans1 = CStr(MsgBox("A new version of this software is available." & Chr(13) & Chr(13) & "Do you want to log into your personal software portal at www.addin-portal.example to get the new version.", MsgBoxStyle.YesNo, oprogram))
-                If ans1 = "6" Then
+                ans1 = MsgBox("A new version of this software is available." & Chr(13) & Chr(13) & "Do you want to log into your personal software portal at www.addin-portal.example to get the new version.", MsgBoxStyle.YesNo, oprogram)
+                If ans1 = vbYes Then
                     Process.Start("https://secure.softwarekey.com/solo/customers/Default.aspx?AuthorID=YOUR_AUTHOR_ID")
                 End If
             Else
@@ -473,7 +471,7 @@ Module Module1
                 ElseIf part = 3 Then
                     Num(3) = Val(Mid(version, lastdot + 1, i - lastdot))
                     lastdot = i
-                    Num(4) = Val(Microsoft.VisualBasic.Right(version, Len(version) - lastdot))
+                    Num(4) = Val(Right(version, Len(version) - lastdot))
                 End If
             End If
         Next
@@ -508,12 +506,12 @@ Module Module1
                 a = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
                 a = Right(a, Len(a) - 8)  'Removes CALMEMEX  identifier
                 latestversion = a
-                b = Microsoft.VisualBasic.Right(Trim(READER.ReadLine), 1)   'Reads in line 2, puts into a string
+                b = Right(Trim(READER.ReadLine), 1)   'Reads in line 2, puts into a string
                 e = Trim(READER.ReadLine())   'Reads in line 3, puts into a string
-                checkdays = Microsoft.VisualBasic.Right(e, Len(e) - 10)
-                c = Microsoft.VisualBasic.Right(Trim(READER.ReadLine), 1)   'Reads in line 4, puts into a string
+                checkdays = Right(e, Len(e) - 10)
+                c = Right(Trim(READER.ReadLine), 1)   'Reads in line 4, puts into a string
                 d = Trim(READER.ReadLine())   'Reads in line 5, puts into a string
-                f = Microsoft.VisualBasic.Right(Trim(READER.ReadLine), 1)   'Reads in line 6, puts into a string
+                f = Right(Trim(READER.ReadLine), 1)   'Reads in line 6, puts into a string
                 If (Licence_type(0) = "FREE Licence" Or Licence_type(0) = "Trial Licence" Or Licence_type(0) = "Lite - Unlocked Version") Or unlockval = False Or valid_licence = False Then   'Default to INVALID LICENce ad values
                     c = Microsoft.VisualBasic.Right(Trim(READER.ReadLine), 1)   'Reads in line 7, puts into a string
                     d = Trim(READER.ReadLine())   'Reads in line 8, puts into a string
@@ -540,8 +538,8 @@ Module Module1
 
     Public Function CheckAddress(ByVal URL As String) As Boolean
         Try
-            Dim Req As System.Net.WebRequest = System.Net.WebRequest.Create(URL)
-            Dim Resp As System.Net.WebResponse = Req.GetResponse()
+            Dim Req As WebRequest = WebRequest.Create(URL)
+            Dim Resp As WebResponse = Req.GetResponse()
             Resp.Close()
         Catch ex As Exception
             Return False
