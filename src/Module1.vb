@@ -52,7 +52,7 @@ Module Module1
     Public msg1, msg2, val1, val2 As String
     Public installedversion, latestversion As String
     Public oWebconnect, ovalidfile As Boolean
-    Public ans1, a, b, c, d, e, f As String
+    Public ans1, versionline, autocheckflag, c, d, checkdaysline, f As String
     Public oDestination(20) As String
     Private app As Integer
     Private vExcel As Integer = 13
@@ -421,7 +421,7 @@ Module Module1
     Public Sub checkforupdates(ByVal oAuto As Boolean)
         installedversion = My.Settings.version
         checkCALMEMEX(address)
-        latestversion = a
+        latestversion = versionline
         If ovalidfile Then
             If installedversion = "" Then
                 My.Settings.version = latestversion
@@ -503,12 +503,12 @@ Module Module1
         If checkCALMEMEX(address) = True Then
             If oWebconnect Then
                 Dim READER As New StreamReader(CLIENT.OpenRead(address))
-                a = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
-                a = Right(a, Len(a) - 8)  'Removes CALMEMEX  identifier
-                latestversion = a
-                b = Right(Trim(READER.ReadLine), 1)   'Reads in line 2, puts into a string
-                e = Trim(READER.ReadLine())   'Reads in line 3, puts into a string
-                checkdays = Right(e, Len(e) - 10)
+                versionline = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
+                versionline = Right(versionline, Len(versionline) - 8)  'Removes CALMEMEX  identifier
+                latestversion = versionline
+                autocheckflag = Right(Trim(READER.ReadLine), 1)   'Reads in line 2, puts into a string
+                checkdaysline = Trim(READER.ReadLine())   'Reads in line 3, puts into a string
+                checkdays = Right(checkdaysline, Len(checkdaysline) - 10)
                 c = Right(Trim(READER.ReadLine), 1)   'Reads in line 4, puts into a string
                 d = Trim(READER.ReadLine())   'Reads in line 5, puts into a string
                 f = Right(Trim(READER.ReadLine), 1)   'Reads in line 6, puts into a string
@@ -518,7 +518,7 @@ Module Module1
                     f = Microsoft.VisualBasic.Right(Trim(READER.ReadLine), 1)   'Reads in line 9, puts into a string
                 End If
                 READER.Close()
-                If b = "Y" Then
+                If autocheckflag = "Y" Then
                     My.Settings.Autocheck = True
                 Else
                     My.Settings.Autocheck = False
@@ -552,11 +552,11 @@ Module Module1
         oWebconnect = CheckAddress(address)
         If oWebconnect Then
             Dim READER As New StreamReader(CLIENT.OpenRead(address))
-            a = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
+            versionline = Trim(READER.ReadLine())   'Reads in line 1, puts into a string
             READER.Close()
             CLIENT.Dispose()
-            If Left(a, 8) = "CALMEMEX" Then   'Checks for CALMEMEX triplet String
-                a = Right(a, Len(a) - 8)  'Removes CALMEMEX  identifier
+            If Left(versionline, 8) = "CALMEMEX" Then   'Checks for CALMEMEX triplet String
+                versionline = Right(versionline, Len(versionline) - 8)  'Removes CALMEMEX  identifier
                 ovalidfile = True
                 Return True
             Else
