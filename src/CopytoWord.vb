@@ -85,7 +85,7 @@ Module CopytoWord
 
         If word_captions = True Then
             ' The paragraph mark puts the pasted item in its own paragraph below the caption.
-            newword.Selection.TypeText(header_text & CStr(Chr(13)))
+            newword.Selection.TypeText(header_text & vbCr)
             newword.Selection.Collapse(Direction:=word.WdCollapseDirection.wdCollapseEnd)
             newword.Selection.MoveStart(Unit:=word.WdUnits.wdCharacter, Count:=1)
         End If
@@ -225,7 +225,7 @@ error1:
                 copytype = 23
         End Select
 
-        Dim tmpbutton As Integer = copytype
+        Dim currenttype As Integer = copytype
 
         ' Assumes the target document starts in portrait, so the first landscape item opens a new
         ' section.
@@ -238,7 +238,7 @@ error1:
             ' A name qualifies only if its reference has no #REF! or #NAME? error, and it is
             ' sheet-scoped (contains "!") only when showautonames is True. Its comment must also
             ' start with "Pub" or "Pic", or be blank when incblanks is True.
-            If InStr(1, CStr(myname.RefersTo), "#REF!") = 0 And InStr(1, CStr(myname.RefersTo), "#NAME?") = 0 AndAlso (showautonames = False And InStr(1, CStr(myname.name), "!") = 0 Or showautonames = True) AndAlso (Left(CStr(myname.Comment), 3) = "Pub" Or Left(CStr(myname.Comment), 3) = "Pic" Or Left(CStr(myname.Comment), 3) = "" And incblanks = True) Then
+            If InStr(1, myname.RefersTo, "#REF!") = 0 And InStr(1, myname.RefersTo, "#NAME?") = 0 AndAlso (showautonames = False And InStr(1, myname.name, "!") = 0 Or showautonames = True) AndAlso (Left(myname.Comment, 3) = "Pub" Or Left(myname.Comment, 3) = "Pic" Or Left(myname.Comment, 3) = "" And incblanks = True) Then
 
                 myname.RefersToRange.Copy
 
@@ -284,7 +284,7 @@ error1:
                     pasteword(copytype)
                 End If
                 ' Undo any "Pic" override so the next name uses the type chosen by the button.
-                copytype = tmpbutton
+                copytype = currenttype
             End If
 
         Next
@@ -364,7 +364,7 @@ error1:
                 copytype = 23
         End Select
 
-        Dim tmpbutton As Integer = copytype
+        Dim currenttype As Integer = copytype
 
         openword()
 
@@ -405,7 +405,7 @@ error1:
                         If Mid(ActivePivottable.AlternativeText, 6, 1) <> "P" Then
                             pasteword(copytype)
                         End If
-                        copytype = tmpbutton
+                        copytype = currenttype
 
                     End If
                 End If
