@@ -103,7 +103,7 @@ Module CopytoPowerPoint
         End If
 
         If newslide Then
-            opres.Slides.Add(opres.Slides.Count + 1, 11)
+            opres.Slides.Add(opres.Slides.Count + 1, PpSlideLayout.ppLayoutTitleOnly)
             opres.Application.ActiveWindow.view.GotoSlide(opres.Slides.Count)
             If Justfilename = "" Then
                 Justfilename = activebook.Name

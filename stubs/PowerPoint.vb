@@ -10,6 +10,10 @@ Namespace Microsoft.Office.Interop.PowerPoint
         ppViewSlide
     End Enum
 
+    Public Enum PpSlideLayout
+        ppLayoutTitleOnly = 11
+    End Enum
+
     Public Enum PpPasteDataType
         ppPasteEnhancedMetafile
         ppPasteOLEObject
@@ -63,10 +67,10 @@ Namespace Microsoft.Office.Interop.PowerPoint
     Public Class Slides
         Inherits Items(Of Slide)
 
-        ''' <summary>Layout 11 gives the slide a title placeholder as its first shape.</summary>
-        Public Overloads Function Add(Index As Integer, Layout As Integer) As Slide
+        ''' <summary>The title-only layout gives the slide a title placeholder as its first shape.</summary>
+        Public Overloads Function Add(Index As Integer, Layout As PpSlideLayout) As Slide
             Dim slide As New Slide
-            If Layout = 11 Then slide.Shapes.Add(New Shape With {.Kind = "title"})
+            If Layout = PpSlideLayout.ppLayoutTitleOnly Then slide.Shapes.Add(New Shape With {.Kind = "title"})
             Insert(Index - 1, slide)
             Return slide
         End Function
