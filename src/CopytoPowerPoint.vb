@@ -375,7 +375,6 @@ Module CopytoPowerPoint
         open_powerpoint()
 
         Dim sheet As Excel.Worksheet
-        Dim chartobject As PowerPoint.Slide
         Dim i As Integer
 
         For Each sheet In activebook.Worksheets
@@ -453,7 +452,6 @@ Module CopytoPowerPoint
 
         Globals.ThisAddIn.Application.StatusBar = "Processing Complete"
         newPowerpoint.ActiveWindow.ViewType = PpViewType.ppViewNormal
-        chartobject = Nothing
         Globals.ThisAddIn.Application.CutCopyMode = 0
     End Sub
 
